@@ -304,7 +304,7 @@ Public Class XpTaskBox
         ' The state is cleared first because Hashtable.Add throws when the name is already a key.
         mControlState.Clear()
 
-        If Not Espandi Then Exit Sub
+        If Espandi Then Exit Sub
 
         Dim ctrl As Control
 
