@@ -6,6 +6,9 @@ Public Class TaskBoxTests
 
 #Region " Aiuti "
 
+    ' Il formato di una task box nuova: Standard, Generico
+    Private Shared ReadOnly mFormato As TaskBoxFormato = Temi.GetTaskBoxTheme(TemiStile.Standard, TaskBoxStile.Generico)
+
     Private Shared Function Disegna(ByVal box As Control) As Bitmap
         Dim bmp As New Bitmap(box.Width, box.Height)
         box.DrawToBitmap(bmp, New Rectangle(0, 0, box.Width, box.Height))
@@ -54,18 +57,17 @@ Public Class TaskBoxTests
 
     <Fact()> _
     Public Sub Mostra_IntestazioneCorpoEBordo()
-        Dim formato As TaskBoxFormato = Temi.GetTaskBoxTheme(TemiStile.Standard, TaskBoxStile.Generico)
         Dim bmp As Bitmap = Disegna(Box())
 
         Assert.Equal(0, bmp.GetPixel(100, 8).A)
-        Assert.True(Vicino(bmp.GetPixel(2, 36), formato.LeftHeaderColor))
-        Assert.True(Vicino(bmp.GetPixel(170, 36), formato.RightHeaderColor))
-        Assert.True(Vicino(bmp.GetPixel(100, 100), formato.BodyColor))
-        Assert.True(Conta(bmp, New Rectangle(8, 16, 60, 24), formato.HeaderTextColor) > 0)
-        Assert.True(Conta(bmp, New Rectangle(176, 19, 21, 21), formato.HeaderTextColor) > 0)
+        Assert.True(Vicino(bmp.GetPixel(2, 36), mFormato.LeftHeaderColor))
+        Assert.True(Vicino(bmp.GetPixel(170, 36), mFormato.RightHeaderColor))
+        Assert.True(Vicino(bmp.GetPixel(100, 100), mFormato.BodyColor))
+        Assert.True(Conta(bmp, New Rectangle(8, 16, 60, 24), mFormato.HeaderTextColor) > 0)
+        Assert.True(Conta(bmp, New Rectangle(176, 19, 21, 21), mFormato.HeaderTextColor) > 0)
         ' Bordo su tutti e quattro i lati, angoli arrotondati
         For Each p As Point In New Point() {New Point(0, 100), New Point(199, 100), New Point(100, 16), New Point(100, 149)}
-            Assert.True(Vicino(bmp.GetPixel(p.X, p.Y), formato.BorderColor), p.ToString())
+            Assert.True(Vicino(bmp.GetPixel(p.X, p.Y), mFormato.BorderColor), p.ToString())
         Next
         Assert.Equal(0, bmp.GetPixel(0, 16).A)
         Assert.Equal(0, bmp.GetPixel(199, 149).A)
@@ -93,7 +95,7 @@ Public Class TaskBoxTests
     <Fact()> _
     Public Sub Icona_DisegnataESpostaIlTesto()
         Dim taskBox As XpTaskBox = Box()
-        Dim testo As Color = Temi.GetTaskBoxTheme(TemiStile.Standard, TaskBoxStile.Generico).HeaderTextColor
+        Dim testo As Color = mFormato.HeaderTextColor
         Dim senza As Bitmap = Disegna(taskBox)
         taskBox.Icona = SystemIcons.Information
         Dim con As Bitmap = Disegna(taskBox)
@@ -115,7 +117,7 @@ Public Class TaskBoxTests
         form.Controls.Add(taskBox)
         form.Show()
 
-        Dim testo As Color = Temi.GetTaskBoxTheme(TemiStile.Standard, TaskBoxStile.Generico).HeaderTextColor
+        Dim testo As Color = mFormato.HeaderTextColor
         Assert.True(Vicino(Disegna(taskBox).GetPixel(186, 25), testo))
 
         Mouse(taskBox, "OnMouseDown", 33)
@@ -156,17 +158,16 @@ Public Class TaskBoxTests
     <Fact()> _
     Public Sub PassaggioDelMouse_Evidenzia()
         Dim taskBox As XpTaskBox = Box()
-        Dim formato As TaskBoxFormato = Temi.GetTaskBoxTheme(TemiStile.Standard, TaskBoxStile.Generico)
         Dim testo As New Rectangle(8, 16, 60, 24)
         Dim chevron As New Rectangle(176, 19, 21, 21)
 
-        Assert.Equal(0, Conta(Disegna(taskBox), testo, formato.HeaderTextHighlightColor))
+        Assert.Equal(0, Conta(Disegna(taskBox), testo, mFormato.HeaderTextHighlightColor))
         Mouse(taskBox, "OnMouseMove", 32)
         Assert.True(taskBox.Ridurre)
         Dim bmp As Bitmap = Disegna(taskBox)
-        Assert.True(Conta(bmp, testo, formato.HeaderTextHighlightColor) > 0)
-        Assert.True(Conta(bmp, chevron, formato.HeaderTextHighlightColor) > 0)
-        Assert.Equal(0, Conta(bmp, testo, formato.HeaderTextColor))
+        Assert.True(Conta(bmp, testo, mFormato.HeaderTextHighlightColor) > 0)
+        Assert.True(Conta(bmp, chevron, mFormato.HeaderTextHighlightColor) > 0)
+        Assert.Equal(0, Conta(bmp, testo, mFormato.HeaderTextColor))
 
         Mouse(taskBox, "OnMouseMove", 33)
         Assert.False(taskBox.Ridurre)
