@@ -48,7 +48,7 @@ Public Class XpTaskBox
 
 #Region " Proprieta pubbliche "
 
-    <Category("Appearance"), DefaultValue(GetType(TemiStile), "Normale"), Description("Imposta il tema del controllo"), Browsable(True)> _
+    <Category("Appearance"), DefaultValue(GetType(TemiStile), "Standard"), Description("Imposta il tema del controllo"), Browsable(True)> _
     Public Property Tema() As TemiStile Implements ITemi.Tema
         Get
             Return mTheme
@@ -77,6 +77,8 @@ Public Class XpTaskBox
         End Get
 
         Set(ByVal Value As Boolean)
+            ' Solo su un cambio reale, come Expand e Collapse
+            If mExpanded = Value Then Exit Property
             mExpanded = Value
             ChangeHeight()
             Me.Invalidate()
@@ -104,7 +106,7 @@ Public Class XpTaskBox
         End Set
     End Property
 
-    <Category("Appearance"), DefaultValue("Titolo"), Description("Testo dell intestazione"), Localizable(True), Browsable(True)> _
+    <Category("Appearance"), DefaultValue(""), Description("Testo dell intestazione"), Localizable(True), Browsable(True)> _
     Public Property Intestazione() As String
         Get
             Return mstrHeaderText
@@ -159,11 +161,15 @@ Public Class XpTaskBox
 
         'Area interna
         If mExpanded Then
+            path.Dispose()
             path = Forma.RoundedRect(wholeRectangle, 5, 1, Angolo.All)
-            e.Graphics.FillPath(New SolidBrush(theme.BodyColor), path)
+            Dim bodyBrush As New SolidBrush(theme.BodyColor)
+            e.Graphics.FillPath(bodyBrush, path)
+            bodyBrush.Dispose()
         End If
 
         'Intestazione
+        path.Dispose()
         If mExpanded Then
             ' When expanded, only the top corners are rounded, so the header joins the body drawn
             ' beneath it.
@@ -177,25 +183,30 @@ Public Class XpTaskBox
         If mExpanded Then
             ' When expanded, the border traces header and body as one rounded outline. When
             ' collapsed, it outlines the header alone.
+            path.Dispose()
             path = Forma.RoundedRect(wholeRectangle, 5, 1, Angolo.All)
         End If
 
         e.Graphics.DrawPath(pen, path)
 
         If Not mIcon Is Nothing Then
-            e.Graphics.DrawIcon(New System.Drawing.Icon(mIcon, New Size(32, 32)), New Rectangle(4, 8, 32, 32))
+            Dim icon32 As New System.Drawing.Icon(mIcon, New Size(32, 32))
+            e.Graphics.DrawIcon(icon32, New Rectangle(4, 8, 32, 32))
+            icon32.Dispose()
             ' The text starts at x=40 to clear the icon (4+32), and Width-64 leaves room for the
             ' chevron at Width-24. With Width 200, the text spans 40 to 176.
             textRectangle = New RectangleF(40, 16, Me.Width - 64, 24)
         Else
-            textRectangle = New RectangleF(8, 16, Me.Width - 24, 24)
+            textRectangle = New RectangleF(8, 16, Me.Width - 32, 24)
         End If
 
         ' The up arrow shows while expanded, and the highlight variants show while the cursor is
         ' over the header.
         e.Graphics.DrawImage(CType(IIf(mExpanded, IIf(mHighlighted, theme.ChevronUpHighlight, theme.ChevronUp), IIf(mHighlighted, theme.ChevronDownHighlight, theme.ChevronDown)), System.Drawing.Image), New Rectangle(Me.Width - 24, 19, 21, 21))
 
-        e.Graphics.DrawString(mstrHeaderText, theme.HeaderFont, CType(IIf(mHighlighted, New SolidBrush(theme.HeaderTextHighlightColor), New SolidBrush(theme.HeaderTextColor)), System.Drawing.SolidBrush), textRectangle, stringF)
+        Dim textBrush As New SolidBrush(CType(IIf(mHighlighted, theme.HeaderTextHighlightColor, theme.HeaderTextColor), Color))
+        e.Graphics.DrawString(mstrHeaderText, theme.HeaderFont, textBrush, textRectangle, stringF)
+        textBrush.Dispose()
 
         'Liberazione delle risorse
         theme = Nothing
@@ -301,7 +312,7 @@ Public Class XpTaskBox
 
     Private Sub HideChildControls()
 
-        ' The state is cleared first because Hashtable.Add throws when the name is already a key.
+        ' The state is cleared first because Hashtable.Add throws when the control is already a key.
         mControlState.Clear()
 
         If Espandi Then Exit Sub
@@ -310,7 +321,7 @@ Public Class XpTaskBox
 
         'Nasconde tutti i controlli contenuti nella task box
         For Each ctrl In Me.Controls
-            mControlState.Add(ctrl.Name, ctrl.Visible)
+            mControlState.Add(ctrl, ctrl.Visible)
             ctrl.Visible = False
         Next
     End Sub
@@ -321,8 +332,8 @@ Public Class XpTaskBox
 
         'Mostra tutti i controlli contenuti nella task box
         For Each ctrl In Me.Controls
-            If mControlState.ContainsKey(ctrl.Name) Then
-                ctrl.Visible = CBool(mControlState.Item(ctrl.Name))
+            If mControlState.ContainsKey(ctrl) Then
+                ctrl.Visible = CBool(mControlState.Item(ctrl))
             Else
                 ' Controls with no saved state, such as those added after collapsing, are shown.
                 ctrl.Visible = True

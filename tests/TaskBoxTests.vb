@@ -109,8 +109,6 @@ Public Class TaskBoxTests
     Public Sub ClicSullIntestazione_RiduceEMostraIFigli()
         Dim primo As New Button
         Dim nascosto As New Button
-        primo.Name = "primo"
-        nascosto.Name = "nascosto"
         nascosto.Visible = False
         Dim taskBox As XpTaskBox = Box(primo, nascosto)
         Dim form As New Form
@@ -141,6 +139,7 @@ Public Class TaskBoxTests
     Public Sub ExpandCollapse_SoloSuCambioReale()
         Dim taskBox As XpTaskBox = Box()
 
+        taskBox.Espandi = True
         taskBox.Expand()
         Assert.Equal(150, taskBox.Height)
         taskBox.Collapse()
@@ -149,6 +148,7 @@ Public Class TaskBoxTests
         taskBox.Expand()
         Assert.Equal(150, taskBox.Height)
 
+        taskBox.Espandi = False
         taskBox.Espandi = False
         Assert.Equal(40, taskBox.Height)
         taskBox.Espandi = True
