@@ -120,7 +120,7 @@ Public Class XpTaskBox
 
 #End Region
 
-#Region " Proprietaa interne "
+#Region " Proprieta interne "
 
     <Description("ritorno l area del controllo"), Browsable(False)> _
     Friend ReadOnly Property Area() As Rectangle
@@ -243,7 +243,7 @@ Public Class XpTaskBox
             End If
         End If
 
-        ' If - highlightchanged - then - refreshimage..
+        ' If the highlight changed, repaint.
         If setInvalidate Then Invalidate()
 
     End Sub
@@ -260,7 +260,7 @@ Public Class XpTaskBox
     End Sub
 
     Protected Overrides Sub OnMouseLeave(ByVal e As System.EventArgs)
-        ' - When - leaving - the - control, - turn - hightlighting - off.
+        ' When leaving the control, turn highlighting off.
         If mHighlighted Then
             mHighlighted = False
             Invalidate()
@@ -272,7 +272,7 @@ Public Class XpTaskBox
 #Region " Gestione della dimensione e visibilita del controllo "
 
     Private Sub ChangeHeight()
-        ' - Change - the - control's - height - and initialize the visibility state fo the controls
+        ' Change the control's height and save or restore the visibility of its controls
         If mExpanded = False Then
             ' The height is saved before shrinking so that expanding can restore it. A height of
             ' 40 is the bottom of the header band.
