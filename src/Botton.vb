@@ -142,7 +142,6 @@ Public Class XpTaskBox
         e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
         'Risorse comuni
         Dim headerRectangle As New RectangleF(0, 16, Me.Width, 24)
-        Dim containerRectangle As New RectangleF(0, 40, Me.Width, Me.Height - 40)
         Dim wholeRectangle As New RectangleF(0, 16, Me.Width, Me.Height - 16)
 
         Dim path As New Drawing2D.GraphicsPath
@@ -212,7 +211,6 @@ Public Class XpTaskBox
         theme = Nothing
         headerRectangle = Nothing
         textRectangle = Nothing
-        containerRectangle = Nothing
         wholeRectangle = Nothing
 
         path.Dispose()
