@@ -13,7 +13,7 @@ Friend Class Temi
         {"#505050", "#8C8C8C", "#A0A0A0", "#F5F5F5", "#FFFFFF", "#DCDCDC"}, _
         {"#F0F0F0", "#C8C8C8", "#A0A0A0", "#E6E6E6", "#1E1E1E", "#646464"}}
 
-    Private Shared mFormati(7) As TaskBoxFormato
+    Private Shared mFormati(mColori.GetUpperBound(0)) As TaskBoxFormato
 
 #End Region
 
